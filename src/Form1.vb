@@ -108,7 +108,7 @@ Public Class Form1
             DataGridView1.Rows.Add("Procesador", cap)
         Catch ex As Exception
             ' Rows are added only after every query, so any failure leaves the grid empty.
-            MsgBox(ex)
+            MsgBox(ex.Message)
         End Try
     End Sub
 

@@ -178,7 +178,7 @@ Public Class Verificando
             CargarCPUsEnGrid()
             VerificarCPU()
         Catch ex As Exception
-            MsgBox(ex)
+            MsgBox(ex.Message)
         End Try
     End Sub
 
