@@ -55,8 +55,9 @@ Namespace System.Management
                         instances.Add(instance)
                     End If
                 ElseIf instance IsNot Nothing AndAlso line.Contains("=") AndAlso Not line.StartsWith(";") Then
-                    Dim name As String = line.Substring(0, line.IndexOf("=")).Trim()
-                    instance(name) = New PropertyData(name, line.Substring(line.IndexOf("=") + 1).Trim())
+                    Dim equals As Integer = line.IndexOf("=")
+                    Dim name As String = line.Substring(0, equals).Trim()
+                    instance(name) = New PropertyData(name, line.Substring(equals + 1).Trim())
                 End If
             Next
 

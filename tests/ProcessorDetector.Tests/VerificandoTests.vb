@@ -71,6 +71,6 @@ Public Class VerificandoTests
         MenuItem(form, "MenuToolStripMenuItem").PerformClick()
 
         Assert.False(form.Visible)
-        Assert.True(Application.OpenForms.OfType(Of Form1)().Single(Function(f) f.Visible).Visible)
+        Assert.Single(Application.OpenForms.OfType(Of Form1)(), Function(f) f.Visible)
     End Sub
 End Class
