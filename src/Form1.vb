@@ -4,21 +4,21 @@ Public Class Form1
 
     ''' <summary>
     ''' Returns each property as "Name-&gt;Value" on its own line, each preceded by a newline, so
-    ''' callers strip the prefix and Trim. Returns Nothing when no instance matches, and the "Error:
-    ''' " text instead of throwing.
+    ''' callers strip the prefix and Trim. Returns an empty string when no instance matches, and the
+    ''' "Error: " text instead of throwing.
     ''' </summary>
     Public Function ExecuteWQLQuery(ByVal strWQL As String) As String
-        Dim result As String
+        Dim result As String = ""
 
         Try
             Dim oSelectQuery As New SelectQuery(strWQL)
-            Dim oSearcher As New ManagementObjectSearcher(oSelectQuery)
-
-            For Each oReturn As Object In oSearcher.Get
-                For Each oProperty As PropertyData In oReturn.Properties
-                    result &= vbNewLine & oProperty.Name & "->" & Convert.ToString(oProperty.Value)
+            Using oSearcher As New ManagementObjectSearcher(oSelectQuery), oResults As ManagementObjectCollection = oSearcher.Get
+                For Each oReturn As Object In oResults
+                    For Each oProperty As PropertyData In oReturn.Properties
+                        result &= vbNewLine & oProperty.Name & "->" & Convert.ToString(oProperty.Value)
+                    Next
                 Next
-            Next
+            End Using
 
         Catch ex As Exception
             result = "Error: " & ex.Message

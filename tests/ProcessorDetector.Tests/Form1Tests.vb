@@ -22,6 +22,28 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub AWmiThatCannotBeReadIsReportedInAMessageBox()
+        UseWmi(Genuine)
+        File.Delete(Environment.GetEnvironmentVariable("WMI_REPOSITORY"))
+        Dim boxes As Integer = 0
+        Dim closer As New Timer With {.Interval = 100}
+        AddHandler closer.Tick, Sub()
+                                    For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                        boxes += 1
+                                        box.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+
+        Dim form As New Form1()
+        form.Show()
+
+        closer.Stop()
+        Assert.Equal(1, boxes)
+        Assert.Equal(0, Grid(form).Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub ExecuteWQLQueryReturnsTheErrorTextForAQueryItCannotRead()
         UseWmi(Genuine)
         Assert.StartsWith("Error: ", New Form1().ExecuteWQLQuery("select from Win32_BIOS"))
