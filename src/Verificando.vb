@@ -95,10 +95,10 @@ Public Class Verificando
 
     ''' <summary>
     ''' Only the first Win32_Processor instance is read, so on machines with several sockets the
-    ''' others are ignored. If there are no instances, every field keeps its default.
+    ''' others are ignored. If there are no instances, the texts stay empty and the counts 0.
     ''' </summary>
     Private Function GetCpuWmi() As CpuInfo
-        Dim info As New CpuInfo
+        Dim info As New CpuInfo With {.Name = "", .Manufacturer = "", .ProcessorId = ""}
 
         ' Nota: NumberOfCores y NumberOfLogicalProcessors pueden ser 0 en algunos equipos virtuales; el SO suele llenarlo.
         Using searcher As New ManagementObjectSearcher(
@@ -332,10 +332,10 @@ Public Class Verificando
         Dim goodManufacturer As Boolean = False
         ' A manufacturer that contains neither "Intel" nor "AMD" leaves goodManufacturer False, so
         ' it is always flagged here.
-        If If(cpuWmi.Manufacturer, "").IndexOf("Intel", StringComparison.OrdinalIgnoreCase) >= 0 Then
+        If cpuWmi.Manufacturer.IndexOf("Intel", StringComparison.OrdinalIgnoreCase) >= 0 Then
             goodManufacturer = pnpIds.Any(Function(s) s IsNot Nothing AndAlso
                               s.IndexOf("GenuineIntel", StringComparison.OrdinalIgnoreCase) >= 0)
-        ElseIf If(cpuWmi.Manufacturer, "").IndexOf("AMD", StringComparison.OrdinalIgnoreCase) >= 0 Then
+        ElseIf cpuWmi.Manufacturer.IndexOf("AMD", StringComparison.OrdinalIgnoreCase) >= 0 Then
             goodManufacturer = pnpIds.Any(Function(s) s IsNot Nothing AndAlso
                               s.IndexOf("AuthenticAMD", StringComparison.OrdinalIgnoreCase) >= 0)
         End If
@@ -347,7 +347,7 @@ Public Class Verificando
 
         ' Caso 2B: WMI dice x64 (tu M1015)
         If kernelCpu.Arch = "x86" AndAlso
-       If(cpuWmi.Name, "").IndexOf("64", StringComparison.OrdinalIgnoreCase) >= 0 Then
+       cpuWmi.Name.IndexOf("64", StringComparison.OrdinalIgnoreCase) >= 0 Then
             sospechoso = True
             motivos.Add("El SO reporta x86 pero el nombre WMI sugiere 64-bit.")
         End If
