@@ -31,15 +31,15 @@ Public Class Form1
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
-            Dim info, arq, ram, cap, dir, modelom As String
-            Dim ram1 As Integer
+            Dim info, arq, serie, procesador, usuario, modelo As String
+            Dim modulos As Integer
             Dim canram As Double
             ' Long because one module's Capacity in bytes can exceed the Integer range.
-            Dim cap1 As Long
+            Dim capacidad As Long
 
-            dir = ExecuteWQLQuery("select username from Win32_ComputerSystem")
-            dir = dir.Replace("UserName->", "")
-            dir = dir.Trim
+            usuario = ExecuteWQLQuery("select username from Win32_ComputerSystem")
+            usuario = usuario.Replace("UserName->", "")
+            usuario = usuario.Trim
 
             info = ExecuteWQLQuery("select caption from Win32_OperatingSystem")
             arq = ExecuteWQLQuery("select OSArchitecture from Win32_OperatingSystem")
@@ -50,17 +50,17 @@ Public Class Form1
             info = info.Trim
             arq = arq.Trim
 
-            ram = ExecuteWQLQuery("select SerialNumber from Win32_BIOS")
-            ram = ram.Replace("SerialNumber->", "")
-            ram = ram.Trim
+            serie = ExecuteWQLQuery("select SerialNumber from Win32_BIOS")
+            serie = serie.Replace("SerialNumber->", "")
+            serie = serie.Trim
 
-            modelom = ExecuteWQLQuery("select Model from Win32_ComputerSystem")
-            modelom = modelom.Replace("Model->", "")
-            modelom = modelom.Trim
+            modelo = ExecuteWQLQuery("select Model from Win32_ComputerSystem")
+            modelo = modelo.Replace("Model->", "")
+            modelo = modelo.Trim
 
             Using searcher As New ManagementObjectSearcher("SELECT Capacity FROM Win32_PhysicalMemory")
                 ' One Win32_PhysicalMemory instance per installed module.
-                ram1 = searcher.Get.Count
+                modulos = searcher.Get.Count
             End Using
 
             Dim slots As Integer = 0
@@ -72,40 +72,40 @@ Public Class Form1
                     End If
                 Next
             End Using
-            cap1 = 0
+            capacidad = 0
 
             Using searcher As New ManagementObjectSearcher("Select Capacity from Win32_PhysicalMemory")
                 For Each obj As ManagementObject In searcher.Get()
-                    cap1 += CLng(obj("Capacity"))
+                    capacidad += CLng(obj("Capacity"))
                 Next
             End Using
 
             ' Bytes to GB, rounded to two places: two 8589934592-byte modules give 17179869184 /
             ' 1073741824 = 16.
-            canram = Math.Round(cap1 / (1024 * 1024 * 1024), 2)
+            canram = Math.Round(capacidad / (1024 * 1024 * 1024), 2)
 
-            cap = ExecuteWQLQuery("SELECT Name FROM Win32_Processor")
-            cap = cap.Replace("Name->", "")
-            cap = cap.Trim
+            procesador = ExecuteWQLQuery("SELECT Name FROM Win32_Processor")
+            procesador = procesador.Replace("Name->", "")
+            procesador = procesador.Trim
 
             DataGridView1.Columns.Clear()
             DataGridView1.Columns.Add("Propiedad", "Propiedad")
             DataGridView1.Columns.Add("Valor", "Valor")
             DataGridView1.Rows.Clear()
 
-            DataGridView1.Rows.Add("Usuario", dir)
+            DataGridView1.Rows.Add("Usuario", usuario)
             DataGridView1.Rows.Add("Sistema Operativo", info & " " & arq)
-            DataGridView1.Rows.Add("N° Serie", ram)
-            DataGridView1.Rows.Add("Modelo", modelom)
+            DataGridView1.Rows.Add("N° Serie", serie)
+            DataGridView1.Rows.Add("Modelo", modelo)
             ' When no array reports MemoryDevices, only the module count is shown.
             If slots > 0 Then
-                DataGridView1.Rows.Add("Slots RAM", ram1 & " / " & slots)
+                DataGridView1.Rows.Add("Slots RAM", modulos & " / " & slots)
             Else
-                DataGridView1.Rows.Add("Slots RAM", ram1)
+                DataGridView1.Rows.Add("Slots RAM", modulos)
             End If
 
             DataGridView1.Rows.Add("RAM", canram & " GB")
-            DataGridView1.Rows.Add("Procesador", cap)
+            DataGridView1.Rows.Add("Procesador", procesador)
         Catch ex As Exception
             ' Rows are added only after every query, so any failure leaves the grid empty.
             MsgBox(ex.Message)
