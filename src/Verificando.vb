@@ -85,8 +85,7 @@ Public Class Verificando
         Using searcher As New ManagementObjectSearcher(
 "SELECT Name, PNPDeviceID, HardwareID FROM Win32_PnPEntity WHERE PNPClass = 'Processor'")
             For Each mo As ManagementObject In searcher.Get()
-                Dim pnpId As String = Convert.ToString(mo("PNPDeviceID"))
-                IDs.Add(pnpId)
+                IDs.Add(Convert.ToString(mo("PNPDeviceID")))
             Next
         End Using
 
@@ -248,8 +247,7 @@ Public Class Verificando
                             Try
                                 ' ~MHz is normally a DWORD. A value that cannot be converted is
                                 ' shown as its raw text.
-                                Dim mhzVal As Integer = Convert.ToInt32(mhzObj)
-                                mhzStr = mhzVal.ToString()
+                                mhzStr = Convert.ToInt32(mhzObj).ToString()
                             Catch
                                 mhzStr = Convert.ToString(mhzObj).Trim()
                             End Try
@@ -372,7 +370,7 @@ Public Class Verificando
         If pnpIds IsNot Nothing AndAlso pnpIds.Count > 0 Then
             ' The IDs are joined with "|" so one regex search covers every processor entry. The
             ' first match in list order decides the SKU.
-            sku_desde_pnp = IntelSkuFromPnp(String.Join("|", pnpIds.ToArray()))
+            sku_desde_pnp = IntelSkuFromPnp(String.Join("|", pnpIds))
         End If
 
         ' Caso M1015: modelo de Nombre Wmi y de pnp (Las 2 cosas deben coincidir)
