@@ -120,7 +120,7 @@ Public Class Verificando
         Return info
     End Function
 
-    ' ---------- NORMALIZADORES PARA TU CASO ----------
+    ' ---------- NORMALIZADORES ----------
     ' NOMBRE -> SKU de marca
     Private Function IntelSkuFromBrand(brand As String) As String
         If String.IsNullOrEmpty(brand) Then Return ""
@@ -145,7 +145,7 @@ Public Class Verificando
     Private Function IntelSkuFromPnp(pnp As String) As String
         If String.IsNullOrEmpty(pnp) Then Return ""
 
-        ' a) El patrón que diste exactamente:
+        ' a) El patrón exacto:
         Dim m As Match = Regex.Match(
             pnp,
             "CORE\(TM\)_(i[3579])[-_\s]?(\d{3,5}[A-Z]?\d*[A-Z]?)",
@@ -315,7 +315,7 @@ Public Class Verificando
         Dim pnpIds As List(Of String) = GetCpuPnpIds()
         Dim kernelCpu As KernelCpuInfo = GetCpuKernelInfo()
 
-        ' ---- VEREDICTO PARA TU CASO CONCRETO ----
+        ' ---- VEREDICTO ----
         Dim sospechoso As Boolean = False
         Dim motivos As New List(Of String)
 
@@ -343,14 +343,14 @@ Public Class Verificando
             motivos.Add("PNPDeviceID no coincide con el fabricante reportado por WMI.")
         End If
 
-        ' Caso 2B: WMI dice x64 (tu M1015)
+        ' Caso 2B: WMI dice x64 (M1015)
         If kernelCpu.Arch = "x86" AndAlso
        cpuWmi.Name.IndexOf("64", StringComparison.OrdinalIgnoreCase) >= 0 Then
             sospechoso = True
             motivos.Add("El SO reporta x86 pero el nombre WMI sugiere 64-bit.")
         End If
 
-        ' Caso 3: Nombres no son iguales (REPITE)
+        ' Caso 3: Nombres no son iguales
         If Not String.IsNullOrEmpty(reg_name) AndAlso Not String.IsNullOrEmpty(cpuWmi.Name) Then
             ' Only the first 15 characters of each name are compared, lower-cased. "Intel(R)
             ' Core(TM) i7-2670QM" becomes "intel(r) core(t", so names that differ only further on
@@ -363,7 +363,7 @@ Public Class Verificando
             End If
         End If
 
-        ' Caso 4: Nombre de CPU y modelo de fábrica en WMI y PnP-ID difiere (Repite)
+        ' Caso 4: Nombre de CPU y modelo de fábrica en WMI y PnP-ID difiere
         Dim sku_desde_wmi As String = IntelSkuFromBrand(cpuWmi.Name)
         Dim sku_desde_pnp As String = ""
 
